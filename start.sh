@@ -6,6 +6,7 @@ cd "$(dirname "$0")"
 dpkg -s mono-devel mono-fastcgi-server4 nginx-light postgresql >/dev/null 2>&1 || {
     apt-get update && DEBIAN_FRONTEND=noninteractive apt-get install -y mono-devel mono-fastcgi-server4 nginx-light postgresql; }
 dotnet build src/App.vbproj && dotnet build stubs/Stubs.vbproj
+(cd src && npm ci --no-audit --no-fund)
 cp stubs/Login.aspx src/
 
 pg=$(ls /usr/lib/postgresql)
