@@ -15,7 +15,9 @@ pg_ctlcluster $pg main restart
 su postgres -c "psql -qc \"CREATE ROLE ipdashboard LOGIN PASSWORD 'ipdashboard'\"; createdb -O ipdashboard ipdashboard" 2>/dev/null || true
 PGPASSWORD=ipdashboard psql -q -h 127.0.0.1 -U ipdashboard -f db/schema.sql ipdashboard
 
-pkill -f fastcgi-mono-server4 && while pgrep -f fastcgi-mono-server4 >/dev/null; do sleep 1; done
+# Mono binds without SO_REUSEADDR: wait until the old server's port has no sockets left, TIME-WAIT included.
+pkill -f fastcgi-mono-server4 || true
+while [ -n "$(ss -Htan 'sport = :9000')" ]; do sleep 1; done
 setsid nohup fastcgi-mono-server4 /applications=/:$PWD/src /socket=tcp:127.0.0.1:9000 >/tmp/ipdashboard-fastcgi.log 2>&1 &
 cat >/tmp/ipdashboard-nginx.conf <<CONF
 pid /tmp/ipdashboard-nginx.pid;
