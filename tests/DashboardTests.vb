@@ -5,29 +5,18 @@
 Public Class DashboardTests
     Private Shared ReadOnly Today As Date = Date.Today
 
-    Private Shared Sub Sql(text As String, ParamArray values() As Object)
-        Using con As New NpgsqlConnection("Host=127.0.0.1;Database=ipdashboard;Username=ipdashboard;Password=ipdashboard"),
-              cmd As New NpgsqlCommand(text, con)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("p" & i, If(values(i), DBNull.Value))
-            Next
-            con.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
     ''' <summary>Clears the code's rows of an earlier run, then puts in its hospitals code0, code1, ... with the beds given.</summary>
     Private Shared Sub NewCode(code As String, ParamArray beds() As Integer)
-        Sql("DELETE FROM admission WHERE mh_code IN (SELECT mh_code FROM hospital WHERE ho_code = @p0);" &
+        FillTable("DELETE FROM admission WHERE mh_code IN (SELECT mh_code FROM hospital WHERE ho_code = @p0);" &
             "DELETE FROM hospital WHERE ho_code = @p0", code)
         For i = 0 To beds.Length - 1
-            Sql("INSERT INTO hospital VALUES (@p0, @p1, @p2, @p3)", code & i, "Hospital " & code & i, code, beds(i))
+            FillTable("INSERT INTO hospital VALUES (@p0, @p1, @p2, @p3)", code & i, "Hospital " & code & i, code, beds(i))
         Next
     End Sub
 
     ''' <summary>Puts in n admissions to the code's first hospital.</summary>
     Private Shared Sub Admit(code As String, category As String, admitted As Date, discharged As Date?, Optional n As Integer = 1)
-        Sql("INSERT INTO admission SELECT @p0, @p1, @p2::date, @p3::date FROM generate_series(1, @p4)", code & 0, category, admitted, discharged, n)
+        FillTable("INSERT INTO admission SELECT @p0, @p1, @p2::date, @p3::date FROM generate_series(1, @p4)", code & 0, category, admitted, discharged, n)
     End Sub
 
     Private Shared Function SignIn(code As String) As HttpClient
