@@ -92,18 +92,19 @@ Partial Class IP_IPDashboard
         Dim totalbed As Decimal
         Dim NetIncome As Decimal
         Dim bor As Decimal
-        ' Only the first row is read, and it needs a non-zero DISCHARGECOUNT. For example, LOS 90
-        ' and DISCHARGECOUNT 40 give 2.25.
-        alospatient = Math.Round(dt.Rows(0)("LOS").ToString() / Convert.ToInt32(dt.Rows(0)("DISCHARGECOUNT").ToString()), 2)
-        ' Convert.ToInt32 rounds the average to the nearest even integer on ties, so 2.25 becomes
-        ' 2 and 2.5 also becomes 2. With ADMITTEDCOUNT 45, this gives 90 occupied bed-days.
-        bor = Math.Round(Convert.ToInt32(dt.Rows(0)("ADMITTEDCOUNT").ToString()) * Convert.ToInt32(alospatient), 2)
-        ' Capacity is always 30 days of beds, whichever period opdate selects. For example, 20
-        ' beds give 600.
-        totalbed = Math.Round(Convert.ToInt32(dt.Rows(0)("TOTBED").ToString()) * Convert.ToInt32(30), 2)
+        ' Only the first row is read; with no discharges in the period the average stays 0. For
+        ' example, LOS 90 and DISCHARGECOUNT 40 give 2.25.
+        If Convert.ToInt32(dt.Rows(0)("DISCHARGECOUNT").ToString()) > 0 Then
+            alospatient = Math.Round(dt.Rows(0)("LOS").ToString() / Convert.ToInt32(dt.Rows(0)("DISCHARGECOUNT").ToString()), 2)
+        End If
+        ' The average keeps its fraction. With ADMITTEDCOUNT 45, this gives 101.25 occupied bed-days.
+        bor = Math.Round(Convert.ToInt32(dt.Rows(0)("ADMITTEDCOUNT").ToString()) * alospatient, 2)
+        ' Capacity is the beds times the days of the period that opdate selects. For example, 20
+        ' beds over the 30 days of M give 600.
+        totalbed = Math.Round(Convert.ToInt32(dt.Rows(0)("TOTBED").ToString()) * (todate - fromdate).Days, 2)
 
-        ' This is the occupancy percentage. For example, 90 / 600 * 100 = 15.
-        NetIncome = Math.Round(Convert.ToInt32(bor) / Convert.ToInt32(totalbed) * 100, 2)
+        ' This is the occupancy percentage. For example, 101.25 / 600 * 100 = 16.875, shown as 16.88.
+        NetIncome = Math.Round(bor / Convert.ToInt32(totalbed) * 100, 2)
 
         sbChartData.Append("<chart caption='Average Length of Stay : " + alospatient.ToString() + ",    Bed Occupancy Rate-" + NetIncome.ToString() + "%'  lowerlimit='0' showValue='1' upperlimit='100' valuebelowpivot='1' lowerlimitdisplay='Low' upperlimitdisplay='High' numbersuffix='%' theme='fint'>")
         sbChartData.Append("<colorrange>")
@@ -133,7 +134,11 @@ Partial Class IP_IPDashboard
                 For Each dr As DataRow In dt.Rows
                     ' Dividing two integers with "/" gives a Double, so fractions are kept before
                     ' rounding. For example, 7 / 2 = 3.5.
-                    alos = Math.Round(Convert.ToInt32(dr("LOS").ToString().Trim()) / Convert.ToInt32(dr("DISCHARGECOUNT").ToString.Trim()), 2)
+                    ' A year with no discharges yet gives 0.
+                    alos = 0
+                    If Convert.ToInt32(dr("DISCHARGECOUNT").ToString.Trim()) > 0 Then
+                        alos = Math.Round(Convert.ToInt32(dr("LOS").ToString().Trim()) / Convert.ToInt32(dr("DISCHARGECOUNT").ToString.Trim()), 2)
+                    End If
                     sbChartData.Append("<set name='" + dr("adate").ToString().Trim() + "'  value='" & alos & "' toolText='" + dr("adate").ToString().Trim() + "' showName='0' />")
                 Next
                 sbChartData.Append("</graph>")

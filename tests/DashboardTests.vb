@@ -74,13 +74,18 @@ Public Class DashboardTests
     Public Sub Bedoccupancychart_GivesAverageStayAndOccupancyOfThePeriod()
         NewCode("TBOR", 20)
         Admit("TBOR", "General", Today.AddDays(-10), Today.AddDays(-8), 30)
-        Admit("TBOR", "General", Today.AddDays(-10), Today.AddDays(-7), 10)
+        Admit("TBOR", "General", Today.AddDays(-11), Today.AddDays(-8), 10)
         Admit("TBOR", "General", Today.AddDays(-1), Nothing, 5)
         Admit("TBOR", "General", Today.AddDays(-200), Today.AddDays(-190))
-        ' LOS 90 over 40 discharges gives 2.25; 45 admitted * 2 days over 20 beds * 30 days gives 15%.
-        Dim chart = ForPeriod(SignIn("TBOR"), "Bedoccupancychart", "M")
-        Assert.Contains("caption='Average Length of Stay : 2.25,    Bed Occupancy Rate-15%'", chart)
-        Assert.Contains("<dial value='15' ", chart)
+        ' LOS 90 over 40 discharges gives 2.25; 45 admitted * 2.25 days over 20 beds * 30 days gives 16.88%.
+        Dim client = SignIn("TBOR")
+        Dim chart = ForPeriod(client, "Bedoccupancychart", "M")
+        Assert.Contains("caption='Average Length of Stay : 2.25,    Bed Occupancy Rate-16.88%'", chart)
+        Assert.Contains("<dial value='16.88' ", chart)
+        ' A year: LOS 100 over 41 gives 2.44; 46 * 2.44 over 20 beds * 365 days gives 1.54%.
+        Assert.Contains("Average Length of Stay : 2.44,    Bed Occupancy Rate-1.54%", ForPeriod(client, "Bedoccupancychart", "Y"))
+        ' A week without discharges.
+        Assert.Contains("Average Length of Stay : 0,    Bed Occupancy Rate-0%", ForPeriod(client, "Bedoccupancychart", "W"))
     End Sub
 
     <Fact>
@@ -90,8 +95,10 @@ Public Class DashboardTests
         Admit("TALOS", "General", #5/1/2020#, #5/5/2020#)
         Admit("TALOS", "General", #12/30/2020#, Nothing)
         Admit("TALOS", "General", #1/1/2021#, #1/2/2021#)
+        Admit("TALOS", "General", #1/1/2022#, Nothing)
         Assert.EndsWith("><set name='2020'  value='3.5' toolText='2020' showName='0' />" &
-                        "<set name='2021'  value='1' toolText='2021' showName='0' /></graph>",
+                        "<set name='2021'  value='1' toolText='2021' showName='0' />" &
+                        "<set name='2022'  value='0' toolText='2022' showName='0' /></graph>",
                         PageMethod(SignIn("TALOS"), "LoadALOS", "{""Type"":"""",""CostCnt"":""""}"))
     End Sub
 
