@@ -3,14 +3,10 @@ Imports System.Web.Services
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports System.Web.Services.WebMethodAttribute
 
 Partial Class IP_IPDashboard
     Inherits System.Web.UI.Page
     Implements System.Web.SessionState.IRequiresSessionState
-    Public Sub New()
-
-    End Sub
     Dim objGenFun As New GenFunction
     ''' <summary>
     ''' The hospital list is bound only on the first request, and the session check runs on every
@@ -24,7 +20,7 @@ Partial Class IP_IPDashboard
         objGenFun.CheckSession()
     End Sub
     <WebMethod()>
-    Public Shared Function Patientcount(ByVal paramData As Dictionary(Of String, [String])) As String
+    Public Shared Function Patientcount(ByVal paramData As Dictionary(Of String, String)) As String
         Dim objBT As New IPDashboardBLL()
         Dim dt As New DataTable
         Dim dtitem As New DataTable
@@ -63,7 +59,7 @@ Partial Class IP_IPDashboard
 
     End Function
     <WebMethod()>
-    Public Shared Function Bedoccupancychart(ByVal paramData As Dictionary(Of String, [String])) As String
+    Public Shared Function Bedoccupancychart(ByVal paramData As Dictionary(Of String, String)) As String
         Dim objBT As New IPDashboardBLL()
         Dim dt As New DataTable
         Dim dtitem As New DataTable
