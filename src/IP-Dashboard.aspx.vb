@@ -23,10 +23,7 @@ Partial Class IP_IPDashboard
     Public Shared Function Patientcount(ByVal paramData As Dictionary(Of String, String)) As String
         Dim objBT As New IPDashboardBLL()
         Dim dt As New DataTable
-        Dim dtitem As New DataTable
         Dim sbChartData As New System.Text.StringBuilder()
-        Dim objGenFun As New GenFunction
-        Dim tmdate As String = ""
         Dim fromdate As Date
         Dim todate As Date
         If paramData("opdate") <> "" Then
@@ -39,10 +36,7 @@ Partial Class IP_IPDashboard
             End If
         End If
 
-        ' tmdate is never changed from "", so todate is always today.
-        If tmdate = "" Then
-            todate = Date.Today
-        End If
+        todate = Date.Today
 
         dt = objBT.GetPatientList(System.Web.HttpContext.Current.Session("HoCode"), fromdate, todate)
         ' When there are no rows, the chart gets an empty string.
@@ -62,11 +56,8 @@ Partial Class IP_IPDashboard
     Public Shared Function Bedoccupancychart(ByVal paramData As Dictionary(Of String, String)) As String
         Dim objBT As New IPDashboardBLL()
         Dim dt As New DataTable
-        Dim dtitem As New DataTable
         Dim sbChartData As New System.Text.StringBuilder()
-        Dim objGenFun As New GenFunction
 
-        Dim tmdate As String = ""
         Dim fromdate As Date
         Dim todate As Date
         If paramData("opdate") <> "" Then
@@ -79,9 +70,7 @@ Partial Class IP_IPDashboard
             End If
         End If
 
-        If tmdate = "" Then
-            todate = Date.Today
-        End If
+        todate = Date.Today
 
         dt = objBT.GetBOR(System.Web.HttpContext.Current.Session("HoCode"), fromdate, todate)
         Dim alospatient As Decimal
@@ -97,10 +86,10 @@ Partial Class IP_IPDashboard
         bor = Math.Round(Convert.ToInt32(dt.Rows(0)("ADMITTEDCOUNT").ToString()) * alospatient, 2)
         ' Capacity is the beds times the days of the period that opdate selects. For example, 20
         ' beds over the 30 days of M give 600.
-        totalbed = Math.Round(Convert.ToInt32(dt.Rows(0)("TOTBED").ToString()) * (todate - fromdate).Days, 2)
+        totalbed = Convert.ToInt32(dt.Rows(0)("TOTBED").ToString()) * (todate - fromdate).Days
 
         ' This is the occupancy percentage. For example, 101.25 / 600 * 100 = 16.875, shown as 16.88.
-        NetIncome = Math.Round(bor / Convert.ToInt32(totalbed) * 100, 2)
+        NetIncome = Math.Round(bor / totalbed * 100, 2)
 
         sbChartData.Append("<chart caption='Average Length of Stay : " + alospatient.ToString() + ",    Bed Occupancy Rate-" + NetIncome.ToString() + "%'  lowerlimit='0' showValue='1' upperlimit='100' valuebelowpivot='1' lowerlimitdisplay='Low' upperlimitdisplay='High' numbersuffix='%' theme='fint'>")
         sbChartData.Append("<colorrange>")
@@ -152,7 +141,7 @@ Partial Class IP_IPDashboard
         dt = objlab.GetALOS(System.Web.HttpContext.Current.Session("HoCode"))
         ' The bed count comes from the first row of a separate query. That same count divides
         ' every year's admissions.
-        dttotbed = New IPDashboardBLL().totbed(System.Web.HttpContext.Current.Session("HoCode"))
+        dttotbed = objlab.totbed(System.Web.HttpContext.Current.Session("HoCode"))
         If Not IsNothing(dt) Then
             If dt.Rows.Count > 0 Then
                 Dim totadm As Decimal
