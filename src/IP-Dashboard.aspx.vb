@@ -21,7 +21,7 @@ Partial Class IP_IPDashboard
     End Sub
     <WebMethod()>
     Public Shared Function Patientcount(ByVal paramData As Dictionary(Of String, String)) As String
-        Dim objBT As New IPDashboardBLL()
+        Dim objIPBLL As New IPDashboardBLL()
         Dim dt As New DataTable
         Dim sbChartData As New System.Text.StringBuilder()
         Dim fromdate As Date
@@ -38,7 +38,7 @@ Partial Class IP_IPDashboard
 
         todate = Date.Today
 
-        dt = objBT.GetPatientList(System.Web.HttpContext.Current.Session("HoCode"), fromdate, todate)
+        dt = objIPBLL.GetPatientList(System.Web.HttpContext.Current.Session("HoCode"), fromdate, todate)
         ' When there are no rows, the chart gets an empty string.
         If Not IsNothing(dt) Then
             If dt.Rows.Count > 0 Then
@@ -54,7 +54,7 @@ Partial Class IP_IPDashboard
     End Function
     <WebMethod()>
     Public Shared Function Bedoccupancychart(ByVal paramData As Dictionary(Of String, String)) As String
-        Dim objBT As New IPDashboardBLL()
+        Dim objIPBLL As New IPDashboardBLL()
         Dim dt As New DataTable
         Dim sbChartData As New System.Text.StringBuilder()
 
@@ -72,26 +72,26 @@ Partial Class IP_IPDashboard
 
         todate = Date.Today
 
-        dt = objBT.GetBOR(System.Web.HttpContext.Current.Session("HoCode"), fromdate, todate)
+        dt = objIPBLL.GetBOR(System.Web.HttpContext.Current.Session("HoCode"), fromdate, todate)
         Dim alospatient As Decimal
         Dim totalbed As Decimal
-        Dim NetIncome As Decimal
         Dim bor As Decimal
+        Dim occupiedbed As Decimal
         ' Only the first row is read; with no discharges in the period the average stays 0. For
         ' example, LOS 90 and DISCHARGECOUNT 40 give 2.25.
         If Convert.ToInt32(dt.Rows(0)("DISCHARGECOUNT").ToString()) > 0 Then
             alospatient = Math.Round(dt.Rows(0)("LOS").ToString() / Convert.ToInt32(dt.Rows(0)("DISCHARGECOUNT").ToString()), 2)
         End If
         ' The average keeps its fraction. With ADMITTEDCOUNT 45, this gives 101.25 occupied bed-days.
-        bor = Math.Round(Convert.ToInt32(dt.Rows(0)("ADMITTEDCOUNT").ToString()) * alospatient, 2)
+        occupiedbed = Math.Round(Convert.ToInt32(dt.Rows(0)("ADMITTEDCOUNT").ToString()) * alospatient, 2)
         ' Capacity is the beds times the days of the period that opdate selects. For example, 20
         ' beds over the 30 days of M give 600.
         totalbed = Convert.ToInt32(dt.Rows(0)("TOTBED").ToString()) * (todate - fromdate).Days
 
         ' This is the occupancy percentage. For example, 101.25 / 600 * 100 = 16.875, shown as 16.88.
-        NetIncome = Math.Round(bor / totalbed * 100, 2)
+        bor = Math.Round(occupiedbed / totalbed * 100, 2)
 
-        sbChartData.Append("<chart caption='Average Length of Stay : " + alospatient.ToString() + ",    Bed Occupancy Rate-" + NetIncome.ToString() + "%'  lowerlimit='0' showValue='1' upperlimit='100' valuebelowpivot='1' lowerlimitdisplay='Low' upperlimitdisplay='High' numbersuffix='%' theme='fint'>")
+        sbChartData.Append("<chart caption='Average Length of Stay : " + alospatient.ToString() + ",    Bed Occupancy Rate-" + bor.ToString() + "%'  lowerlimit='0' showValue='1' upperlimit='100' valuebelowpivot='1' lowerlimitdisplay='Low' upperlimitdisplay='High' numbersuffix='%' theme='fint'>")
         sbChartData.Append("<colorrange>")
         ' The gauge bands are 0-30, 30-70 and 70-100 percent. They match the dial's limits of 0 to
         ' 100.
@@ -100,7 +100,7 @@ Partial Class IP_IPDashboard
         sbChartData.Append("<color minvalue='70' maxvalue='100' code='e44a00' />")
         sbChartData.Append("</colorrange>")
         sbChartData.Append("<dials>")
-        sbChartData.Append("<dial value='" + NetIncome.ToString + "'   rearExtension='15' basewidth='8'/>")
+        sbChartData.Append("<dial value='" + bor.ToString + "'   rearExtension='15' basewidth='8'/>")
         sbChartData.Append("</dials>")
         sbChartData.Append("</chart>")
         Return sbChartData.ToString()
@@ -110,8 +110,8 @@ Partial Class IP_IPDashboard
     Public Shared Function LoadALOS(Type As String, CostCnt As String) As String
         Dim dt As DataTable = New DataTable()
         Dim sbChartData As New System.Text.StringBuilder()
-        Dim objlab As New IPDashboardBLL
-        dt = objlab.GetALOS(System.Web.HttpContext.Current.Session("HoCode"))
+        Dim objIPBLL As New IPDashboardBLL
+        dt = objIPBLL.GetALOS(System.Web.HttpContext.Current.Session("HoCode"))
         If Not IsNothing(dt) Then
             If dt.Rows.Count > 0 Then
                 Dim alos As Decimal
@@ -137,19 +137,19 @@ Partial Class IP_IPDashboard
         Dim dt As DataTable = New DataTable()
         Dim dttotbed As DataTable = New DataTable()
         Dim sbChartData As New System.Text.StringBuilder()
-        Dim objlab As New IPDashboardBLL
-        dt = objlab.GetALOS(System.Web.HttpContext.Current.Session("HoCode"))
+        Dim objIPBLL As New IPDashboardBLL
+        dt = objIPBLL.GetALOS(System.Web.HttpContext.Current.Session("HoCode"))
         ' The bed count comes from the first row of a separate query. That same count divides
         ' every year's admissions.
-        dttotbed = objlab.totbed(System.Web.HttpContext.Current.Session("HoCode"))
+        dttotbed = objIPBLL.totbed(System.Web.HttpContext.Current.Session("HoCode"))
         If Not IsNothing(dt) Then
             If dt.Rows.Count > 0 Then
-                Dim totadm As Decimal
+                Dim btr As Decimal
                 sbChartData.Append("<graph xAxisName='Year' yAxisName='Bed TurnOver Ratio' thousandSeparatorPosition='4' pieSliceDepth='30' formatNumber='0' formatNumberScale='0'  sFormatNumber='0'  sFormatNumberScale='0' >")
                 For Each dr As DataRow In dt.Rows
                     ' For example, 1200 admissions over 40 beds give a ratio of 30.
-                    totadm = Math.Round(Convert.ToInt32(dr("admittedcount").ToString().Trim()) / Convert.ToInt32(dttotbed.Rows(0).Item("totbed")), 2)
-                    sbChartData.Append("<set name='" + dr("adate").ToString().Trim() + "'  value='" & totadm & "' toolText='" + dr("adate").ToString().Trim() + "' showName='0' />")
+                    btr = Math.Round(Convert.ToInt32(dr("admittedcount").ToString().Trim()) / Convert.ToInt32(dttotbed.Rows(0).Item("totbed")), 2)
+                    sbChartData.Append("<set name='" + dr("adate").ToString().Trim() + "'  value='" & btr & "' toolText='" + dr("adate").ToString().Trim() + "' showName='0' />")
                 Next
                 sbChartData.Append("</graph>")
             End If
